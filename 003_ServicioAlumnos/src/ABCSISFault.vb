@@ -1,0 +1,21 @@
+<System.Runtime.Serialization.DataContract()> Public Class ABCSISFault
+    Dim f_operacion As String
+    Dim f_tipoproblema As String
+
+    Public Property Operacion() As String
+        Get
+            Return f_operacion
+        End Get
+        Set(ByVal value As String)
+            f_operacion = value
+        End Set
+    End Property
+    Public Property TipoProblema() As String
+        Get
+            Return f_tipoproblema
+        End Get
+        Set(ByVal value As String)
+            f_tipoproblema = value
+        End Set
+    End Property
+End Class

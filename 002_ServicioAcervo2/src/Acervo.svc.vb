@@ -552,7 +552,7 @@ Public Class Acervo
 
                 consulta = "select res.idbiblioteca,count(Distinct res.idficha) as titulos,count (Distinct res.no_adqui) as ejemplares, res.nombre" & _
                            " from((SELECT distinct t1.idficha,t1.idbiblioteca, t1.no_adqui, bib.nombre FROM  analisis.ejemplares AS t1  INNER JOIN" & _
-                              " (aqui AND idficha > 1ORDER BY idficha ASC) tablota ON tablota.idficha = t1.idficha" & _
+                              " (aqui AND idficha > 1 ORDER BY idficha ASC) tablota ON tablota.idficha = t1.idficha" & _
                               " left join catalogos.bibliotecas bib on t1.idbiblioteca=bib.idbiblioteca" & _
                               " WHERE(t1.accesible = 2 Or t1.accesible = 3)" & _
                               " union SELECT distinct t1.idficha, t1.idbiblioteca,ejemplares.no_adqui, bib.nombre FROM    analisis.fichas AS t1" & _
@@ -1152,7 +1152,7 @@ Public Class Acervo
                     Dim cb2 As String = " "
                     Dim cm3 As String = " "
                     If idbib >= 0 And tipomat > 0 Then
-                        cb2 = " where ejemplares.idbiblioteca= " & idbib & "and t1.idtipomaterial=" & tipomat
+                        cb2 = " where ejemplares.idbiblioteca= " & idbib & " and t1.idtipomaterial=" & tipomat
                     Else
                         If idbib >= 0 And tipomat <= 0 Then
                             cb2 = " where ejemplares.idbiblioteca= " & idbib
@@ -1341,7 +1341,7 @@ Public Class Acervo
                             " LEFT JOIN catalogos.bibliotecas bib ON ejemplares.idbiblioteca = bib.idbiblioteca " & _
                             "WHERE t1.idficha > 1 " & _
                             "AND (ejemplares.accesible=2 OR ejemplares.accesible=3) "
-                fmat = "UNION SELECT DISTINCT t1.idficha, t1.ficha_no, t1.titulo, t1.autor, t1.clasificacion, t1.isbn, " & _
+                fmat = " UNION SELECT DISTINCT t1.idficha, t1.ficha_no, t1.titulo, t1.autor, t1.clasificacion, t1.isbn, " & _
                 "t1.idbiblioteca, " & _
                 " t1.idtipomaterial  AS idtipomaterial, t2.titulo  AS titulorev " & _
                 "FROM  analisis.fichas AS t1 " & _
@@ -1457,7 +1457,7 @@ Public Class Acervo
         Dim subconj As String
         Dim condcam As String = ""
         If campo > 0 Then
-            condcam = "And tipo=" & campo & ""
+            condcam = "And tipo=" & campo & " "
         Else
             condcam = ""
         End If
@@ -1889,7 +1889,7 @@ Public Class Acervo
     End Function
     Public Function IdFichasDeNumAdqui(ByVal numadqui As String) As FichaNo2 Implements IAcervo.IdFichasDeNumAdqui
         Dim lecta As FichaNo2
-        Dim registros As New List(Of FichaNo)
+        Dim registros As New List(Of FichaNo2)
         Dim lista As FichaNo2, elstr As String, consultasql As Npgsql.NpgsqlCommand
 
         Dim dtrd As Npgsql.NpgsqlDataReader

@@ -64,9 +64,9 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.ServicioAlumnos.My.MySettings
+        Friend ReadOnly Property Settings() As MySettings
             Get
-                Return Global.ServicioAlumnos.My.MySettings.Default
+                Return MySettings.Default
             End Get
         End Property
     End Module

@@ -22,7 +22,8 @@ start_db() {
   mkdir -p "$RUN/pg"
   [ "$(id -u)" = 0 ] && chown postgres "$RUN/pg"
   [ -f "$RUN/pg/data/PG_VERSION" ] || as_postgres "$PG_BIN/initdb -D $RUN/pg/data -U postgres --auth=trust -E UTF8 --locale=C.UTF-8 >/dev/null"
-  as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data -l $RUN/pg/log -o '-c listen_addresses=127.0.0.1 -p $PG_PORT -k $RUN/pg' -w start >/dev/null"
+  as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data status >/dev/null" ||
+    as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data -l $RUN/pg/log -o '-c listen_addresses=127.0.0.1 -p $PG_PORT -k $RUN/pg' -w start >/dev/null"
   if [ -z "$(psql_db -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = '$DB'")" ]; then
     psql_db -d postgres -c "CREATE DATABASE $DB"
     psql_db -d "$DB" -f "$ROOT/db/schema.sql"

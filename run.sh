@@ -9,21 +9,25 @@ RUN="$ROOT/.run"
 PG_BIN=/usr/lib/postgresql/15/bin
 PG_PORT=5433
 DB=biblioteca
+PGD="$RUN/pg"   # PostgreSQL runs as its own user: where it cannot reach this folder, under /tmp
+if [ "$(id -u)" = 0 ] && ! su postgres -s /bin/sh -c "test -x '$ROOT'" 2>/dev/null; then
+  PGD="/tmp/biblioteca-pg-$(printf %s "$ROOT" | md5sum | cut -c1-8)"
+fi
 export MONO_IOMAP=all   # lets the code's "\wss.txt" paths open under Mono
 # name, site folder, project, nginx port, FastCGI port
 SITES=(
   "acervo 002_ServicioAcervo2/src ServicioAcervo2.vbproj 8081 19081 Acervo.svc"
 )
 
-as_postgres() { if [ "$(id -u)" = 0 ]; then su postgres -s /bin/sh -c "$1"; else sh -c "$1"; fi; }
+as_postgres() { if [ "$(id -u)" = 0 ]; then (cd / && su postgres -s /bin/sh -c "$1"); else sh -c "$1"; fi; }
 psql_db() { psql -h 127.0.0.1 -p "$PG_PORT" -U postgres -v ON_ERROR_STOP=1 -q "$@"; }
 
 start_db() {
-  mkdir -p "$RUN/pg"
-  [ "$(id -u)" = 0 ] && chown postgres "$RUN/pg"
-  [ -f "$RUN/pg/data/PG_VERSION" ] || as_postgres "$PG_BIN/initdb -D $RUN/pg/data -U postgres --auth=trust -E UTF8 --locale=C.UTF-8 >/dev/null"
-  as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data status >/dev/null" ||
-    as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data -l $RUN/pg/log -o '-c listen_addresses=127.0.0.1 -p $PG_PORT -k $RUN/pg' -w start >/dev/null"
+  mkdir -p "$PGD"
+  [ "$(id -u)" = 0 ] && chown postgres "$PGD"
+  [ -f "$PGD/data/PG_VERSION" ] || as_postgres "$PG_BIN/initdb -D $PGD/data -U postgres --auth=trust -E UTF8 --locale=C.UTF-8 >/dev/null"
+  as_postgres "$PG_BIN/pg_ctl -D $PGD/data status >/dev/null" ||
+    as_postgres "$PG_BIN/pg_ctl -D $PGD/data -l $PGD/log -o '-c listen_addresses=127.0.0.1 -p $PG_PORT -k $PGD' -w start >/dev/null"
   if [ -z "$(psql_db -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = '$DB'")" ]; then
     psql_db -d postgres -c "CREATE DATABASE $DB"
     psql_db -d "$DB" -f "$ROOT/db/schema.sql"
@@ -78,7 +82,7 @@ stop() {
     read -r name _ <<< "$site"
     [ -f "$RUN/$name.pid" ] && { kill "$(cat "$RUN/$name.pid")" 2>/dev/null || true; rm -f "$RUN/$name.pid"; }
   done
-  [ -f "$RUN/pg/data/postmaster.pid" ] && as_postgres "$PG_BIN/pg_ctl -D $RUN/pg/data -m fast -w stop >/dev/null" || true
+  [ -f "$PGD/data/postmaster.pid" ] && as_postgres "$PG_BIN/pg_ctl -D $PGD/data -m fast -w stop >/dev/null" || true
 }
 
 case "${1:-}" in

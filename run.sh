@@ -14,7 +14,7 @@ if [ "$(id -u)" = 0 ] && ! su postgres -s /bin/sh -c "test -x '$ROOT'" 2>/dev/nu
   PGD="/tmp/biblioteca-pg-$(printf %s "$ROOT" | md5sum | cut -c1-8)"
 fi
 export MONO_IOMAP=all   # lets the code's "\wss.txt" paths open under Mono
-# name, site folder, project, nginx port, FastCGI port
+# name, site folder, project, nginx port, FastCGI port, page that answers once started
 SITES=(
   "acervo 002_ServicioAcervo2/src ServicioAcervo2.vbproj 8081 19081 Acervo.svc"
 )

@@ -34,7 +34,7 @@ Public Class AcervoTests
     <Fact>
     Public Sub GrabaUsuario_CambiaLaClave()
         Assert.True(acervo.GrabaUsuario("nueva", "prueba2", "sal2"))
-        Assert.Equal("nueva", DatosDePrueba.Ejecuta("SELECT contrasenia || '/' || salt FROM catalogos.usuariosweb WHERE usuario = 'prueba2'").ToString().Split("/"c)(0))
+        Assert.Equal("nueva", DatosDePrueba.Ejecuta("SELECT contrasenia FROM catalogos.usuariosweb WHERE usuario = 'prueba2'"))
     End Sub
 
     <Fact>

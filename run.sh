@@ -17,6 +17,7 @@ export MONO_IOMAP=all   # lets the code's "\wss.txt" paths open under Mono
 # name, site folder, project, nginx port, FastCGI port, page that answers once started
 SITES=(
   "acervo 002_ServicioAcervo2/src ServicioAcervo2.vbproj 8081 19081 Acervo.svc"
+  "alumno 003_ServicioAlumnos/src ServicioAlumnos.vbproj 8082 19082 Alumno.svc"
 )
 
 as_postgres() { if [ "$(id -u)" = 0 ]; then (cd / && su postgres -s /bin/sh -c "$1"); else sh -c "$1"; fi; }

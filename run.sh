@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # Builds and runs the library back end on 127.0.0.1 (see README.md).
-#   bash run.sh start   build, start PostgreSQL (schema loaded on first start) and the services
+#   bash run.sh start   build, start PostgreSQL (schema loaded on first start), the services and the web catalogue
 #   bash run.sh stop    stop all of it
 #   bash run.sh test    start, run every test project, stop
 set -euo pipefail
@@ -18,6 +18,7 @@ export MONO_IOMAP=all   # lets the code's "\wss.txt" paths open under Mono
 SITES=(
   "acervo 002_ServicioAcervo2/src ServicioAcervo2.vbproj 8081 19081 Acervo.svc"
   "alumno 003_ServicioAlumnos/src ServicioAlumnos.vbproj 8082 19082 Alumno.svc"
+  "catalogo 001_CatalogoWeb/src CatalogoWeb.csproj 8080 19080 Home/Index"
 )
 
 as_postgres() { if [ "$(id -u)" = 0 ]; then (cd / && su postgres -s /bin/sh -c "$1"); else sh -c "$1"; fi; }

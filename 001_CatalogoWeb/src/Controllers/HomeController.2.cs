@@ -304,7 +304,7 @@ namespace CatalogoWeb.Controllers
             {
                 try
                 {
-                    cancelarReservacion = this.alumno.CancelarLaReservacion(alumno, numadqui, idbiblio);
+                    cancelarReservacion = this.alumno.CancelarLaReservacion(alumno, (string)Session["nip"], numadqui, idbiblio);
                     ViewBag.cancelarReservacion = cancelarReservacion;
                 }
                 catch (Exception ex)
@@ -384,7 +384,7 @@ namespace CatalogoWeb.Controllers
             {
                 try
                 {
-                    renovado = alumno.Renovar(user, numadqui, false, idbiblio, false); //se cambio reservacion a FALSE el 30/04/15
+                    renovado = alumno.Renovar(user, nip, numadqui, false, idbiblio, false); //se cambio reservacion a FALSE el 30/04/15
                     ViewBag.renovado = renovado;
                 }catch (Exception ex)
                 {
@@ -415,7 +415,7 @@ namespace CatalogoWeb.Controllers
             {
                 try
                 {
-                    renovado = alumno.Renovar(user, numadqui, false, idbiblio, false); //se cambio reservacion a FALSE el 30/04/15
+                    renovado = alumno.Renovar(user, nip, numadqui, false, idbiblio, false); //se cambio reservacion a FALSE el 30/04/15
                     ViewBag.renovado = renovado;
                 }
                 catch (Exception ex)

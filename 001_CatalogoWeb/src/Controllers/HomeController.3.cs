@@ -7,7 +7,6 @@ using System.Net.NetworkInformation;
 using System.Web.Mvc;
 using CatalogoWeb.ServicioAlumno;
 using CatalogoWeb.ViewModels;
-using InventarioWeb.Controllers;
 
 #endregion
 

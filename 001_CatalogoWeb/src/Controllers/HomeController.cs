@@ -10,6 +10,22 @@ namespace CatalogoWeb.Controllers
 {
     public partial class HomeController : Controller
     {
+    // Both proxies take their endpoints from Web.config.
+    private AcervoClient acervo = new AcervoClient();
+    private ServicioAlumno.AlumnoClient alumno = new ServicioAlumno.AlumnoClient();
+
+    /// <summary>
+    /// Home page with the advanced search form. Once a first term is given, it lists the libraries
+    /// holding records found, each with the count that BusquedaAvanzadaPorBiblioteca pages by.
+    /// </summary>
+    public ActionResult Index(string campo1, string campo2, string campo3, string termino1, string termino2, string termino3, string operador1, string operador2)
+    {
+        if (!string.IsNullOrEmpty(termino1))
+            ViewBag.Bibliotecas = acervo.BusquedaAvanzadaBibliotecas(termino1, termino2, termino3, campo1, campo2, campo3,
+                string.IsNullOrEmpty(termino2) ? "" : operador1, string.IsNullOrEmpty(termino3) ? "" : operador2, 0, -1);
+        return View();
+    }
+
     /// <summary>
     /// Handles an advanced search of up to three terms, showing one page of the service results
     /// sorted by title or author.

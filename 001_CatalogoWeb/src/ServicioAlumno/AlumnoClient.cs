@@ -55,12 +55,12 @@ namespace CatalogoWeb.ServicioAlumno {
             return base.Channel.ListarEscuelas(IdBiblio);
         }
         
-        public string Renovar(string NoCta, string NoAdq, bool RenovarUnaVez, long IdBiblio, bool antesUltimoDia) {
-            return base.Channel.Renovar(NoCta, NoAdq, RenovarUnaVez, IdBiblio, antesUltimoDia);
+        public string Renovar(string NoCta, string ElNiP, string NoAdq, bool RenovarUnaVez, long IdBiblio, bool antesUltimoDia) {
+            return base.Channel.Renovar(NoCta, ElNiP, NoAdq, RenovarUnaVez, IdBiblio, antesUltimoDia);
         }
         
-        public string CancelarLaReservacion(string NoCta, string NoAdq, int idBiblio) {
-            return base.Channel.CancelarLaReservacion(NoCta, NoAdq, idBiblio);
+        public string CancelarLaReservacion(string NoCta, string ElNiP, string NoAdq, int idBiblio) {
+            return base.Channel.CancelarLaReservacion(NoCta, ElNiP, NoAdq, idBiblio);
         }
         
         public string CancelarReservVencidos(string NoCta) {

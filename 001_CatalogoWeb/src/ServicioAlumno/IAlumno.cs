@@ -4,6 +4,7 @@ namespace CatalogoWeb.ServicioAlumno {
     /// WCF contract for the student account service; the configuration name must match the endpoint
     /// contract in the config file.
     /// </summary>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")]
     [System.ServiceModel.ServiceContractAttribute(ConfigurationName="ServicioAlumno.IAlumno")]
     public interface IAlumno {
         
@@ -57,11 +58,11 @@ namespace CatalogoWeb.ServicioAlumno {
         /// </summary>
         [System.ServiceModel.OperationContractAttribute(Action="http://tempuri.org/IAlumno/Renovar", ReplyAction="http://tempuri.org/IAlumno/RenovarResponse")]
         [System.ServiceModel.FaultContractAttribute(typeof(CatalogoWeb.ServicioAlumno.ABCSISFault), Action="http://tempuri.org/IAlumno/RenovarABCSISFaultFault", Name="ABCSISFault", Namespace="http://schemas.datacontract.org/2004/07/ServicioAlumnos")]
-        string Renovar(string NoCta, string NoAdq, bool RenovarUnaVez, long IdBiblio, bool antesUltimoDia);
+        string Renovar(string NoCta, string ElNiP, string NoAdq, bool RenovarUnaVez, long IdBiblio, bool antesUltimoDia);
         
         [System.ServiceModel.OperationContractAttribute(Action="http://tempuri.org/IAlumno/CancelarLaReservacion", ReplyAction="http://tempuri.org/IAlumno/CancelarLaReservacionResponse")]
         [System.ServiceModel.FaultContractAttribute(typeof(CatalogoWeb.ServicioAlumno.ABCSISFault), Action="http://tempuri.org/IAlumno/CancelarLaReservacionABCSISFaultFault", Name="ABCSISFault", Namespace="http://schemas.datacontract.org/2004/07/ServicioAlumnos")]
-        string CancelarLaReservacion(string NoCta, string NoAdq, int idBiblio);
+        string CancelarLaReservacion(string NoCta, string ElNiP, string NoAdq, int idBiblio);
         
         [System.ServiceModel.OperationContractAttribute(Action="http://tempuri.org/IAlumno/CancelarReservVencidos", ReplyAction="http://tempuri.org/IAlumno/CancelarReservVencidosResponse")]
         [System.ServiceModel.FaultContractAttribute(typeof(CatalogoWeb.ServicioAlumno.ABCSISFault), Action="http://tempuri.org/IAlumno/CancelarReservVencidosABCSISFaultFault", Name="ABCSISFault", Namespace="http://schemas.datacontract.org/2004/07/ServicioAlumnos")]

@@ -22,7 +22,7 @@ namespace CatalogoWeb.Controllers
     {
         if (!string.IsNullOrEmpty(termino1))
             ViewBag.Bibliotecas = acervo.BusquedaAvanzadaBibliotecas(termino1, termino2, termino3, campo1, campo2, campo3,
-                string.IsNullOrEmpty(termino2) ? "" : operador1, string.IsNullOrEmpty(termino3) ? "" : operador2, 0, -1);
+                operador1, string.IsNullOrEmpty(termino3) ? "" : operador2, 0, -1);
         return View();
     }
 

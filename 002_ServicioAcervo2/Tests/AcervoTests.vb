@@ -62,6 +62,14 @@ Public Class AcervoTests
     End Sub
 
     <Fact>
+    Public Sub BusquedaAvanzadaFicha_EncuentraElNumeroDeLaSeriadaEnTodasLasBibliotecas()
+        Dim numero As RegistroABCSISFicha = acervo.BusquedaAvanzadaFicha("cenzontle", "", "", "1", "", "", "", "", 16, -1, 0).Single()
+        Assert.Equal(1, numero.TotalReg)
+        Assert.Equal("Boletin del cenzontle 2030", numero.ElTitulo)
+        Assert.Equal("Boletin del cenzontle", numero.TitRev)
+    End Sub
+
+    <Fact>
     Public Sub BusquedaSimpleBibliotecas_CuentaFichasPorBiblioteca()
         Dim bibliotecas As RegistroBiblio() = acervo.BusquedaSimpleBibliotecas("zorzalejo")
         Assert.Equal({"910:12", "911:1"}, bibliotecas.Select(Function(b) b.IdBiblioteca & ":" & b.Fichas))

@@ -2,7 +2,7 @@
 ''' Rows the tests work on, entered once per run as a librarian would: two libraries, a material
 ''' type, a school, two patron groups, three patrons, two web users and 13 records, each with one
 ''' copy and its MARC fields (12 in the central library, one in the north one). A copy is lent and
-''' another is reserved. Rows of an earlier run are removed first. Also opens the client channel.
+''' another is reserved. A serial (material 16) in the north library has one issue with one copy. Rows of an earlier run are removed first. Also opens the client channel.
 ''' </summary>
 Public Class DatosDePrueba
     Public Const Conexion As String = "Server=127.0.0.1;Port=5433;Database=biblioteca;User Id=postgres;Password=x;"
@@ -11,9 +11,10 @@ Public Class DatosDePrueba
     Private Const Datos As String = "
 DELETE FROM prestamo.reservaciones WHERE no_adqui LIKE '91000%' OR no_cuenta LIKE 'PRUEBA%';
 DELETE FROM prestamo.prestamos WHERE no_adqui LIKE '91000%';
-DELETE FROM analisis.etiquetasmarc WHERE idficha BETWEEN 910001 AND 910013;
-DELETE FROM analisis.ejemplares WHERE idficha BETWEEN 910001 AND 910013;
-DELETE FROM analisis.fichas WHERE idficha BETWEEN 910001 AND 910013;
+DELETE FROM analisis.etiquetasmarc WHERE idficha BETWEEN 910001 AND 910021;
+DELETE FROM analisis.ejemplares WHERE idficha BETWEEN 910001 AND 910021;
+DELETE FROM analisis.holdings WHERE idholding = 910020;
+DELETE FROM analisis.fichas WHERE idficha BETWEEN 910001 AND 910021;
 DELETE FROM catalogos.usuarios WHERE no_cuenta LIKE 'PRUEBA%';
 DELETE FROM catalogos.usuariosweb WHERE usuario LIKE 'prueba%';
 DELETE FROM catalogos.escuelas WHERE idescuela = 910;
@@ -21,7 +22,7 @@ DELETE FROM catalogos.grupos WHERE no_grupo IN (910, 911);
 DELETE FROM catalogos.tiposmateriales WHERE idtipomaterial = 910;
 DELETE FROM catalogos.bibliotecas WHERE idbiblioteca IN (910, 911);
 INSERT INTO catalogos.bibliotecas VALUES (910, 'Biblioteca Central de Prueba', 'Central'), (911, 'Biblioteca Norte de Prueba', 'Norte');
-INSERT INTO catalogos.tiposmateriales VALUES (910, 'Libro de prueba');
+INSERT INTO catalogos.tiposmateriales VALUES (910, 'Libro de prueba'), (16, 'Publicación seriada') ON CONFLICT DO NOTHING;
 INSERT INTO catalogos.escuelas VALUES (910, 'Escuela de Prueba', 910);
 INSERT INTO catalogos.grupos (no_grupo, descripcion, reservaciones, dias_reservacion) VALUES (910, 'Alumnos de prueba', 5, 3), (911, 'Sin reservaciones', 0, 3);
 INSERT INTO catalogos.usuarios (no_cuenta, nombre, nip, no_grupo, idescuela, correo) VALUES
@@ -40,6 +41,13 @@ INSERT INTO analisis.etiquetasmarc (idficha, numetiqueta, subcampo, jerarquia, p
   UNION ALL SELECT 910000 + i, 100, 'a', 1, 1, 'Perez Quiroga', 2 FROM generate_series(1, 13) i
   UNION ALL SELECT 910000 + i, 650, 'a', 1, 1, 'Aves canoras', 3 FROM generate_series(1, 13) i
   UNION ALL SELECT 910001, 856, 'u', 1, 1, 'http://127.0.0.1/zorzalejo', 0;
+INSERT INTO analisis.fichas (idficha, ficha_no, tipoficha, titulo, idbiblioteca, idtipomaterial, idholding)
+  VALUES (910020, 910020, 'M', 'Boletin del cenzontle', 911, 16, NULL), (910021, 910021, 'M', 'Boletin del cenzontle 2030', 911, 16, 910020);
+INSERT INTO analisis.holdings VALUES (910020, 910020, 2030, 1, 1);
+INSERT INTO analisis.ejemplares (idficha, ficha_no, no_adqui, idbiblioteca, accesible, ejemplar, idtipomaterial, idholding)
+  VALUES (910021, 910021, '9100021', 911, 2, 1, 16, 910020);
+INSERT INTO analisis.etiquetasmarc (idficha, numetiqueta, subcampo, jerarquia, posicion, contenido, tipo)
+  VALUES (910021, 245, 'a', 1, 1, 'Boletin del cenzontle 2030', 1);
 INSERT INTO prestamo.prestamos (no_adqui, no_cuenta, idbiblioteca, titulo, autor, clasificacion, tipo_material, tipo_prestamo, f_prestamo, f_entrega)
   VALUES ('9100012', 'PRUEBA02', 910, 'Zorzalejo del monte 12', 'Perez Quiroga', 'QL12', 910, 'PD', '2029-12-27', '2030-01-03');
 INSERT INTO prestamo.reservaciones (no_adqui, no_cuenta, idbiblioteca, fecha_inicio, fecha_fin, titulo, usuario)

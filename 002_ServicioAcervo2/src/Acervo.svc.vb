@@ -1194,8 +1194,9 @@ Public Class Acervo
                 Else
 
                     If tipomat > 0 Then
-                        consultaconteo = consulta & "  ORDER BY idficha"
-                        consulta = consulta & "  ORDER BY idficha LIMIT 10 OFFSET " & paginacion
+                        Dim cierre As String = IIf(tipomat = 16, " ) as c1 inner join analisis.holdings as c2 on c1.idholding=c2.idholding inner join analisis.fichas as c3 on c2.idficha= c3.idficha", "")
+                        consultaconteo = consulta & "  ORDER BY idficha" & cierre
+                        consulta = consulta & "  ORDER BY idficha LIMIT 10 OFFSET " & paginacion & cierre
                     Else
                         consultaconteo = consulta & "ORDER BY idficha ASC) tablota ON tablota.idficha = t1.idficha inner join catalogos.bibliotecas on t1.idbiblioteca=bibliotecas.idbiblioteca inner join analisis.ejemplares on t1.idholding=ejemplares.idholding left join catalogos.bibliotecas bib on ejemplares.idbiblioteca =bib.idbiblioteca where t1.idficha>1  AND (ejemplares.accesible=2 OR ejemplares.accesible=3) and t1.idtipomaterial = 16  "
                         consulta = consulta & "ORDER BY idficha ASC) tablota ON tablota.idficha = t1.idficha inner join catalogos.bibliotecas on t1.idbiblioteca=bibliotecas.idbiblioteca inner join analisis.ejemplares on t1.idholding=ejemplares.idholding left join catalogos.bibliotecas bib on ejemplares.idbiblioteca =bib.idbiblioteca where t1.idficha>1  AND (ejemplares.accesible=2 OR ejemplares.accesible=3) and t1.idtipomaterial = 16 ORDER BY idficha LIMIT 10 OFFSET " & paginacion

@@ -2,7 +2,8 @@
 ''' Rows the tests work on, entered once per run as a librarian would: two libraries, a material
 ''' type, a school, two patron groups, three patrons, two web users and 13 records, each with one
 ''' copy and its MARC fields (12 in the central library, one in the north one). A copy is lent and
-''' another is reserved. A serial (material 16) in the north library has one issue with one copy. Rows of an earlier run are removed first. Also opens the client channel.
+''' another is reserved. A serial (material 16) in the north library has one issue with one copy.
+''' Rows of an earlier run are removed first. Also opens the client channel.
 ''' </summary>
 Public Class DatosDePrueba
     Public Const Conexion As String = "Server=127.0.0.1;Port=5433;Database=biblioteca;User Id=postgres;Password=x;"

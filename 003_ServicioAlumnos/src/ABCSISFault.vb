@@ -2,7 +2,7 @@
     Dim f_operacion As String
     Dim f_tipoproblema As String
 
-    Public Property Operacion() As String
+    <System.Runtime.Serialization.DataMember()> Public Property Operacion() As String
         Get
             Return f_operacion
         End Get
@@ -10,7 +10,7 @@
             f_operacion = value
         End Set
     End Property
-    Public Property TipoProblema() As String
+    <System.Runtime.Serialization.DataMember()> Public Property TipoProblema() As String
         Get
             Return f_tipoproblema
         End Get

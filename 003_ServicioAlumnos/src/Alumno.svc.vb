@@ -278,10 +278,10 @@ Public Class Alumno
                     StrAdeudo = New List(Of String)
                     fentrega = New List(Of String)
                     fentregaDias = New List(Of Integer)
+                    If Not readerW.IsClosed Then readerW.Close()
                     sSQL = "select no_adqui,f_entrega, (extract(days from (timestamp '" & ObtenerFechaServer(conn) & "' -  f_entrega))+1) as diferencia from prestamo.prestamos where no_cuenta=@nocta and f_entrega<'" & ObtenerFechaServer(conn) & "'"
                     command = New Npgsql.NpgsqlCommand(sSQL, conn)
                     command.Parameters.AddWithValue("@nocta", NoCta)
-                    If Not readerW.IsClosed Then readerW.Close()
                     readerW = command.ExecuteReader()
                     If readerW.HasRows Then
                         While readerW.Read
@@ -430,6 +430,7 @@ Public Class Alumno
                     If readerW.HasRows Then
                         Return "registro_repetido"
                     Else
+                        readerW.Close()
                         Nombre = SQL_Sin_Apostrofe(Microsoft.VisualBasic.Left(Nombre.Trim, 50))
                         If Not String.IsNullOrEmpty(Correo) Then
                             Correo = SQL_Sin_Apostrofe(Microsoft.VisualBasic.Left(Correo.Trim, 50))
@@ -463,12 +464,14 @@ Public Class Alumno
 
                         sSQL = "INSERT INTO catalogos.usuarios (no_cuenta, nombre, no_grupo, idescuela, correo, domicilio, " _
                                     & "colonia, ciudad_estado, cod_pos, telefono, inicio_vigencia, fin_vigencia, analista) " _
-                                    & "VALUES (@nocta, @nombre, 1, 1, @correo, @domicilio, " _
+                                    & "VALUES (@nocta, @nombre, @grupo, @escuela, @correo, @domicilio, " _
                                     & "@colonia, @ciudad, @codpos, @telefono, CAST(@vigini AS timestamp), " _
                                     & "CAST(@vigfin AS timestamp), 'webusuario')"
                         command = New Npgsql.NpgsqlCommand(sSQL, conn)
                         command.Parameters.AddWithValue("@nocta", NumCuenta)
                         command.Parameters.AddWithValue("@nombre", Nombre)
+                        command.Parameters.AddWithValue("@grupo", NumGrupo)
+                        command.Parameters.AddWithValue("@escuela", Escuela)
                         command.Parameters.AddWithValue("@correo", Correo)
                         command.Parameters.AddWithValue("@domicilio", Domicilio)
                         command.Parameters.AddWithValue("@colonia", Colonia.Trim)
@@ -534,12 +537,13 @@ Public Class Alumno
                     readerW = command.ExecuteReader()
                     If readerW.HasRows Then
                         readerW.Read()
-                        If String.IsNullOrEmpty("f_final") Then
+                        If String.IsNullOrEmpty(readerW.Item("f_final").ToString) Then
                             Return readerW.Item("observaciones")
                         Else
                             Return "No se puede hacer la renovación debido a que el usuario se encuentra bloqueado debido a: " & readerW.Item("observaciones")
                         End If
                     End If
+                    readerW.Close()
                     Dim EstadoCta As New RegistroABCSISDatosCuenta
                     If login = "" Then
 
@@ -553,6 +557,9 @@ Public Class Alumno
                         ElseIf EstadoCta.Estado = "3" Then
                             Return "El Nip del usuario es incorrecto"
                         End If
+                    ElseIf login <> "" AndAlso EstadoCta.Cuenta <> NoCta.Trim Then
+                        ErrAux = 5050
+                        Throw New FaultException(Of ABCSISFault)(New ABCSISFault)
                     End If
                     sSQL = "SELECT prestamos.no_adqui, prestamos.no_cuenta FROM prestamo.prestamos WHERE  prestamos.no_adqui = " _
                     & "@noadq AND prestamos.no_cuenta = @nocta  AND prestamos.idbiblioteca=" & IdBiblio
@@ -639,6 +646,7 @@ Public Class Alumno
                             Dim fechaFinalPD As Date = readerW.Item("f_final")
                             Dim DiasPDprestamo As Integer = readerW.Item("dias_prestamo")
                             Dim NoRenovacionesPD As Integer = readerW.Item("no_renovaciones")
+                            readerW.Close()
                             If CDate(fechaFinalPD.ToString("yyyy-MM-dd")) >= CDate(ObtenerFechaServer(conn)) Then
                                 If Renovaciones >= NoRenovacionesPD Then
                                     Return "Este usuario ya ha renovado " & Renovaciones & " veces este ejemplar y solamente estan permitidas " & NoRenovacionesPD & " renovaciones"
@@ -662,10 +670,11 @@ Public Class Alumno
                                 Renovado = RenovarEjemplar(NoAdq, FechaPrestamo, IDPrestamo, conn)
                             End If
                         Else
+                            readerW.Close()
                             If CDate(Fentrega.ToString("yyyy-MM-dd")) < CDate(ObtenerFechaServer(conn)) Then
                                 Return "El ejemplar que intentas renovar ha expirado su fecha de entrega, favor de pasara a la biblioteca a entregarlo para que la cantidad de la multa no se muy elevada"
                             End If
-                            If Renovaciones > NumRenovaciones Then
+                            If Renovaciones >= NumRenovaciones Then
                                 Return "Ya has agotado la cantidad de veces que puedes renovar un ejemplar"
                             End If
                             If Not renovacionAlExpirar Then

@@ -5,8 +5,8 @@ Imports System.Net
 
 Module VarGlobales
     Public VersionSIABUC9 As String
-    Public Fijos_Sabados As String
-    Public Fijos_Domingos As String
+    <ThreadStatic()> Public Fijos_Sabados As String
+    <ThreadStatic()> Public Fijos_Domingos As String
 
     Public Function ValidarLicenciaLocal() As Byte
         Dim cvu As String
@@ -179,12 +179,12 @@ Module VarGlobales
         Dim Dr As NpgsqlDataReader
         Dim Sql As String
 
-        Sql = "SELECT valor FROM config_siabuc.configuracion WHERE descripcion = 'SABADOS' OR descripcion = 'DOMINGOS'"
+        Sql = "SELECT valor FROM config_siabuc.configuracion WHERE descripcion = 'SABADOS' OR descripcion = 'DOMINGOS' ORDER BY descripcion DESC"
         Cmd = New NpgsqlCommand(Sql, ConServ)
         Dr = Cmd.ExecuteReader
 
-        'El valor se obtine mediante la descripción, suponiendo que
-        'el query siempre va a manda primero el sábado y luego el domingo
+        'El query ordena la descripción de mayor a menor, así que
+        'siempre manda primero el sábado y luego el domingo
         Fijos_Sabados = ""
         Fijos_Domingos = ""
 
@@ -195,6 +195,7 @@ Module VarGlobales
                 Fijos_Domingos = Dr("valor")
             End If
         End While
+        Dr.Close()
     End Sub
 
     Public Function SQL_Sin_Apostrofe(ByVal cad As String) As String
@@ -259,7 +260,7 @@ Module VarGlobales
         LaSQL = "UPDATE catalogos.usuarios SET reserva_actuales = (reserva_actuales - 1) WHERE no_cuenta = @cuenta"
         CmdPg = New NpgsqlCommand(LaSQL, ConPg)
         CmdPg.Parameters.AddWithValue("@cuenta", If(QueCta, ""))
-        Valor2 = CmdPg.ExecuteNonQuery
+        If Valor1 = 1 Then Valor2 = CmdPg.ExecuteNonQuery
 
         If Valor1 = 1 And Valor2 = 1 Then
             Return True
@@ -494,7 +495,7 @@ Module VarGlobales
         Dim Sql As String
         Dim Cmd As NpgsqlCommand
         Dim Dr As NpgsqlDataReader
-        Sql = "SELECT last_value FROM " & LaSecuencia
+        Sql = "SELECT currval('" & LaSecuencia & "') AS last_value"
         Cmd = New NpgsqlCommand(Sql, ConServ)
         Dr = Cmd.ExecuteReader
         If Dr.HasRows Then

@@ -93,6 +93,19 @@ Public Class AcervoTests
     Public Sub CuentaEjemplares_CuentaLosDeLaBiblioteca()
         Assert.Equal(1, acervo.CuentaEjemplares(910013, 911))
         Assert.Equal(0, acervo.CuentaEjemplares(910013, 910))
+        Assert.Equal(1, acervo.CuentaEjemplares(910021, 911, 16))
+        Assert.Equal(0, acervo.CuentaEjemplares(910021, 910, 16))
+    End Sub
+
+    <Fact>
+    Public Sub CargarEjemplaresFicha_GuardaCuantosHayYLiberaLaConexion()
+        Using con As New Npgsql.NpgsqlConnection(DatosDePrueba.Conexion)
+            con.Open()
+            Dim ficha As New Acervo.FichaLibros
+            Assert.Equal(1L, New Acervo().CargarEjemplaresFicha(910001, ficha, con, ""))
+            Assert.Equal(1L, ficha.NumEjemplares)
+            Assert.Equal("9100001", New Npgsql.NpgsqlCommand("SELECT no_adqui FROM analisis.ejemplares WHERE idficha = 910001", con).ExecuteScalar())
+        End Using
     End Sub
 
     <Fact>
@@ -134,6 +147,7 @@ Public Class AcervoTests
         Dim ficha As FichaNo2 = acervo.IdFichasDeNumAdqui("9100004")
         Assert.Equal(910004, ficha.fichano)
         Assert.Equal(910, ficha.idbiblioteca)
+        Assert.Null(acervo.IdFichasDeNumAdqui("A9100004"))
     End Sub
 
     <Fact>
@@ -167,6 +181,9 @@ Public Class AcervoTests
         Dim falla As FaultException(Of ABCSISFault)
         falla = Assert.Throws(Of FaultException(Of ABCSISFault))(Sub() acervo.Reservar("", "1234", "9100002", 910))
         Assert.Equal("Faltan valores en los parámetros de la operación Reservar", falla.Reason.ToString())
+        Assert.Equal("Operación Reservar", falla.Detail.Operacion)
+        falla = Assert.Throws(Of FaultException(Of ABCSISFault))(Sub() acervo.IdFichasDeNumAdqui(""))
+        Assert.StartsWith("Faltan valores en los parámetros", falla.Reason.ToString())
         falla = Assert.Throws(Of FaultException(Of ABCSISFault))(Sub() acervo.LogIn("PRUEBA01", ""))
         Assert.Equal("Faltan valores en los parámetros de la operación ValidaUsuario", falla.Reason.ToString())
         falla = Assert.Throws(Of FaultException(Of ABCSISFault))(Sub() acervo.Disponibilidad2(0, 910, 0, 0))
@@ -186,6 +203,21 @@ Public Class AcervoTests
     Public Sub Reservar_EjemplarPrestadoVenceTresDiasHabilesDespuesDeLaEntrega()
         Assert.Equal("Reservación con Exito!!", acervo.Reservar("PRUEBA03", "1234", "9100012", 910))
         Assert.Equal(New Date(2030, 1, 8), DatosDePrueba.Ejecuta("SELECT fecha_fin FROM prestamo.reservaciones WHERE no_adqui = '9100012'"))
+    End Sub
+
+    <Fact>
+    Public Sub Reservar_FechaFinalSaltaLosFestivosYLosFinesDeSemanaQueNoCuentan()
+        ' Due on Wednesday the 9th, with Thursday the 10th a holiday: Friday, Monday and Tuesday.
+        Assert.Equal("Reservación con Exito!!", acervo.Reservar("PRUEBA03", "1234", "9100010", 910))
+        Assert.Equal(New Date(2030, 1, 15), DatosDePrueba.Ejecuta("SELECT fecha_fin FROM prestamo.reservaciones WHERE no_adqui = '9100010'"))
+        ' With Saturdays counted (the update leaves the SABADOS row after DOMINGOS): Thursday, Friday, Saturday.
+        DatosDePrueba.Ejecuta("UPDATE config_siabuc.configuracion SET valor = 'true' WHERE descripcion = 'SABADOS'")
+        Try
+            Assert.Equal("Reservación con Exito!!", acervo.Reservar("PRUEBA03", "1234", "9100009", 910))
+        Finally
+            DatosDePrueba.Ejecuta("UPDATE config_siabuc.configuracion SET valor = 'false' WHERE descripcion = 'SABADOS'")
+        End Try
+        Assert.Equal(New Date(2030, 1, 19), DatosDePrueba.Ejecuta("SELECT fecha_fin FROM prestamo.reservaciones WHERE no_adqui = '9100009'"))
     End Sub
 
     <Fact>

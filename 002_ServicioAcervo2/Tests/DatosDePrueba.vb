@@ -1,8 +1,9 @@
 ''' <summary>
 ''' Rows the tests work on, entered once per run as a librarian would: two libraries, a material
 ''' type, a school, two patron groups, three patrons, two web users and 13 records, each with one
-''' copy and its MARC fields (12 in the central library, one in the north one). A copy is lent and
-''' another is reserved. A serial (material 16) in the north library has one issue with one copy.
+''' copy and its MARC fields (12 in the central library, one in the north one). Three copies are
+''' lent and another is reserved; 2030-01-10 is a holiday. A serial (material 16) in the north
+''' library has one issue with one copy.
 ''' Rows of an earlier run are removed first. Also opens the client channel.
 ''' </summary>
 Public Class DatosDePrueba
@@ -22,6 +23,7 @@ DELETE FROM catalogos.escuelas WHERE idescuela = 910;
 DELETE FROM catalogos.grupos WHERE no_grupo IN (910, 911);
 DELETE FROM catalogos.tiposmateriales WHERE idtipomaterial = 910;
 DELETE FROM catalogos.bibliotecas WHERE idbiblioteca IN (910, 911);
+INSERT INTO prestamo.no_laborables VALUES ('2030-01-10') ON CONFLICT DO NOTHING;
 INSERT INTO catalogos.bibliotecas VALUES (910, 'Biblioteca Central de Prueba', 'Central'), (911, 'Biblioteca Norte de Prueba', 'Norte');
 INSERT INTO catalogos.tiposmateriales VALUES (910, 'Libro de prueba'), (16, 'Publicación seriada') ON CONFLICT DO NOTHING;
 INSERT INTO catalogos.escuelas VALUES (910, 'Escuela de Prueba', 910);
@@ -50,7 +52,9 @@ INSERT INTO analisis.ejemplares (idficha, ficha_no, no_adqui, idbiblioteca, acce
 INSERT INTO analisis.etiquetasmarc (idficha, numetiqueta, subcampo, jerarquia, posicion, contenido, tipo)
   VALUES (910021, 245, 'a', 1, 1, 'Boletin del cenzontle 2030', 1);
 INSERT INTO prestamo.prestamos (no_adqui, no_cuenta, idbiblioteca, titulo, autor, clasificacion, tipo_material, tipo_prestamo, f_prestamo, f_entrega)
-  VALUES ('9100012', 'PRUEBA02', 910, 'Zorzalejo del monte 12', 'Perez Quiroga', 'QL12', 910, 'PD', '2029-12-27', '2030-01-03');
+  VALUES ('9100012', 'PRUEBA02', 910, 'Zorzalejo del monte 12', 'Perez Quiroga', 'QL12', 910, 'PD', '2029-12-27', '2030-01-03'),
+         ('9100010', 'PRUEBA02', 910, 'Zorzalejo del monte 10', 'Perez Quiroga', 'QL10', 910, 'PD', '2030-01-02', '2030-01-09'),
+         ('9100009', 'PRUEBA02', 910, 'Zorzalejo del monte 9', 'Perez Quiroga', 'QL9', 910, 'PD', '2030-01-09', '2030-01-16');
 INSERT INTO prestamo.reservaciones (no_adqui, no_cuenta, idbiblioteca, fecha_inicio, fecha_fin, titulo, usuario)
   VALUES ('9100011', 'PRUEBA03', 910, CURRENT_DATE, '2030-01-01', 'Zorzalejo del monte 11', 'Carla Prueba');
 "

@@ -279,7 +279,7 @@ Public Class Acervo
                 End If
 
                 If idmat = 16 Then
-                    strres = "select count(*) from ( SELECT e.idficha FROM analisis.fichas fr INNER JOIN analisis.holdings h ON fr.idficha=h.idficha INNER JOIN analisis.fichas fa ON fa.idficha=h.idficha INNER JOIN analisis.ejemplares e ON e.idholding=h.idholding  LEFT JOIN prestamo.prestamos p ON p.no_adqui = e.no_adqui LEFT JOIN catalogos.bibliotecas ON bibliotecas.idbiblioteca = e.idbiblioteca LEFT JOIN prestamo.reservaciones r ON r.no_adqui=e.no_adqui AND r.activa=true LEFT JOIN catalogos.tiposmateriales as tm2 ON fr.idtipomaterial=tm2.idtipomaterial WHERE (fa.idficha = (SELECT holdings.idficha FROM analisis.fichas, analisis.holdings WHERE holdings.idholding = fichas.idholding AND fichas.idficha= 312142 AND e.idbiblioteca='13' AND (e.accesible=2 OR e.accesible=3) ))ORDER BY ejemplar ) as c1 inner join analisis.fichas as c2 on c1.idficha=c2.idficha"
+                    strres = "select count(*) from ( SELECT e.idficha FROM analisis.fichas fr INNER JOIN analisis.holdings h ON fr.idficha=h.idficha INNER JOIN analisis.fichas fa ON fa.idficha=h.idficha INNER JOIN analisis.ejemplares e ON e.idholding=h.idholding  LEFT JOIN prestamo.prestamos p ON p.no_adqui = e.no_adqui LEFT JOIN catalogos.bibliotecas ON bibliotecas.idbiblioteca = e.idbiblioteca LEFT JOIN prestamo.reservaciones r ON r.no_adqui=e.no_adqui AND r.activa=true LEFT JOIN catalogos.tiposmateriales as tm2 ON fr.idtipomaterial=tm2.idtipomaterial WHERE (fa.idficha = (SELECT holdings.idficha FROM analisis.fichas, analisis.holdings WHERE holdings.idholding = fichas.idholding AND fichas.idficha= @idficha" & IIf(idbiblioteca = 0, "", " AND e.idbiblioteca=@idbiblioteca") & " AND (e.accesible=2 OR e.accesible=3) ))ORDER BY ejemplar ) as c1 inner join analisis.fichas as c2 on c1.idficha=c2.idficha"
                 Else
                     strres = "SELECT count(*) AS NumEjemplares FROM analisis.ejemplares where idficha= '" & IdFicha & "'" & condBiblio & " AND (ejemplares.accesible=2 OR ejemplares.accesible=3)"
                 End If
@@ -287,6 +287,8 @@ Public Class Acervo
 
                 LaConexion.Open()
                 ConsultaSql = New Npgsql.NpgsqlCommand(strres, LaConexion)
+                ConsultaSql.Parameters.AddWithValue("@idficha", IdFicha)
+                ConsultaSql.Parameters.AddWithValue("@idbiblioteca", idbiblioteca)
 
                 cuenta = ConsultaSql.ExecuteScalar()
 
@@ -1900,7 +1902,7 @@ Public Class Acervo
         Dim fault As ABCSISFault
         Try
             Using LaConexion As New Npgsql.NpgsqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("PostgreSQLProvider").ConnectionString)
-                If numadqui = 0 Then
+                If String.IsNullOrEmpty(numadqui) OrElse numadqui = "0" Then
                     fault = New ABCSISFault
                     CodigoError = 4545
                     Throw New FaultException(Of ABCSISFault)(fault)
@@ -2035,7 +2037,7 @@ Public Class Acervo
                         If IsDate(queCampo) Then
                             Select Case UCase(EstiloFecha)
                                 Case "ISO"
-                                    cadRes = Format(CDate(queCampo), "yyyy-MM-dd hh:mm:ss")
+                                    cadRes = Format(CDate(queCampo), "yyyy-MM-dd HH:mm:ss")
                                 Case "LATIN", ""
                                     cadRes = Format(CDate(queCampo), "dd/MM/yyyy") 'primer caso
                                 Case "US"
@@ -2113,7 +2115,6 @@ Public Class Acervo
                 End If
 
                 CargarEjemplaresFicha = totalRegs
-                Exit Function
             End If
             F.NumEjemplares = totalRegs
             rsNumAdquis.Close()
@@ -2174,8 +2175,9 @@ Public Class Acervo
             End If
         Catch ex As Exception
             Dim fault As New ABCSISFault
-            fault.Operacion = "Operación ListarMateriales"
+            fault.Operacion = "Operación ListarBibliotecas"
             fault.TipoProblema = ex.ToString()
+            Throw New FaultException(Of ABCSISFault)(fault, New FaultReason(Err.Description), New FaultCode(4545))
         End Try
     End Function
     Public Function ListarMateriales() As RegistroMaterial() Implements IAcervo.ListarMateriales
@@ -2216,6 +2218,7 @@ Public Class Acervo
             Dim fault As New ABCSISFault
             fault.Operacion = "Operación ListarMateriales"
             fault.TipoProblema = ex.ToString()
+            Throw New FaultException(Of ABCSISFault)(fault, New FaultReason(Err.Description), New FaultCode(4545))
         End Try
     End Function
 End Class

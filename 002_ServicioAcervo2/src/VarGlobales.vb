@@ -3,8 +3,8 @@ Imports System.ServiceModel
 
 Module VarGlobales
     Public VersionSIABUC9 As String
-    Public Fijos_Sabados As String
-    Public Fijos_Domingos As String
+    <ThreadStatic()> Public Fijos_Sabados As String
+    <ThreadStatic()> Public Fijos_Domingos As String
 
 
     Public Function ValidarLicenciaLocal() As Byte
@@ -190,7 +190,7 @@ Module VarGlobales
     End Function
 
     Public Sub ObtenerFinesDSemena(ByVal ConServ As Npgsql.NpgsqlConnection)
-        Dim LsSql As String = "SELECT valor FROM config_siabuc.configuracion WHERE descripcion = 'SABADOS' OR descripcion = 'DOMINGOS'"
+        Dim LsSql As String = "SELECT valor FROM config_siabuc.configuracion WHERE descripcion = 'SABADOS' OR descripcion = 'DOMINGOS' ORDER BY descripcion DESC"
         Dim Comando As New Npgsql.NpgsqlCommand(LsSql, ConServ)
         Dim Lee As Npgsql.NpgsqlDataReader = Comando.ExecuteReader()
 
@@ -262,16 +262,14 @@ Module VarGlobales
         LeeNoHabiles = Lee
         For i = 1 To DiasAsumar
             Do
-                If Not LeeNoHabiles.HasRows Then
-                    LaFecha = LaFecha.AddDays(1)
-                    FechaInicial = LaFecha.ToString("yyyy-MM-dd")
-                    Comando = New Npgsql.NpgsqlCommand("SELECT dia FROM prestamo.no_laborables WHERE dia = '" & FechaInicial & "'", ConPg)
-                    If Not Lee.IsClosed Then
-                        Lee.Close()
-                    End If
-                    Lee = Comando.ExecuteReader()
+                LaFecha = LaFecha.AddDays(1)
+                FechaInicial = LaFecha.ToString("yyyy-MM-dd")
+                Comando = New Npgsql.NpgsqlCommand("SELECT dia FROM prestamo.no_laborables WHERE dia = '" & FechaInicial & "'", ConPg)
+                If Not Lee.IsClosed Then
+                    Lee.Close()
                 End If
-            Loop While (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 7 And Not Sabados) Or (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 1 And Not Domingos)
+                Lee = Comando.ExecuteReader()
+            Loop While Lee.HasRows Or (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 7 And Not Sabados) Or (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 1 And Not Domingos)
         Next
 
         LeeNoHabiles = Nothing

@@ -43,7 +43,7 @@ namespace CatalogoWeb.Controllers
                                 FDevolucion = objeto.FDevolucion,
                                 FPrestamo = objeto.FPrestamo,
                                 NumAdqui = objeto.NumAdqui,
-                                Renovacions = objeto.Renovaciones,
+                                Renovaciones = objeto.Renovaciones,
                                 TipoPrestamo = objeto.TipoPrestamo,
                                 Titulo = objeto.Titulo,
                                 TipoMaterial = objeto.TipoMaterial

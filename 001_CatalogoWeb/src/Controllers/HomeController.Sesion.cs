@@ -353,7 +353,7 @@ namespace CatalogoWeb.Controllers
 	                    FEntrega = item.FEntrega,
 	                    FPrestamo = item.FPrestamo,
 	                    NumAdqui = item.NumAdqui,
-	                    Renovacions = item.Renovaciones,
+	                    Renovaciones = item.Renovaciones,
 	                    TipoPrestamo = item.TipoPrestamo,
 	                    Titulo = item.Titulo,
 						IdBiblioteca = item.idbiblio,

@@ -38,7 +38,7 @@ namespace CatalogoWeb.Controllers
             int pageNumber = (page ?? 1);
 
             //Obtenemos la página correspondiente de los registros
-            int SAltarRegistros = pageNumber - 1;
+            int pagina = pageNumber - 1;
             // A missing library or material type is sent as 0.
             int idTipoMaterial = idtipomaterial ?? 0;
             int idBiblioteca = idbiblioteca ?? 0;
@@ -53,7 +53,7 @@ namespace CatalogoWeb.Controllers
             ViewBag.HasPreviousPage = false;
             ViewBag.IsLastPage = false;
 
-            RegistroABCSISFicha[] Ejemplar = null;
+            RegistroABCSISFicha[] fichas = null;
             if (pageNumber == 1)
             {
                 ViewBag.IsFirstPage = true;
@@ -167,12 +167,12 @@ namespace CatalogoWeb.Controllers
                 List<CatalogoWeb.ViewModels.EjemplaresEncontrados> Ejemplares = new List<CatalogoWeb.ViewModels.EjemplaresEncontrados>();
 
               // Passes the terms, fields and operators in separate groups of three.
-              Ejemplar = acervo.BusquedaAvanzadaFicha(termino1,termino2,termino3,    campo1,campo2,campo3,         operador1,operador2,             idTipoMaterial, idBiblioteca, SAltarRegistros);
+              fichas = acervo.BusquedaAvanzadaFicha(termino1,termino2,termino3,    campo1,campo2,campo3,         operador1,operador2,             idTipoMaterial, idBiblioteca, pagina);
                 // A null result goes to the message page. An empty array still renders the view
                 // with no rows.
-                if (Ejemplar != null)
+                if (fichas != null)
                 {
-                    foreach (RegistroABCSISFicha e in Ejemplar)
+                    foreach (RegistroABCSISFicha e in fichas)
                     {
                         Ejemplares.Add(new ViewModels.EjemplaresEncontrados()
                         {

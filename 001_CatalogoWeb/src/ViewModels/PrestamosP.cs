@@ -19,7 +19,7 @@ namespace CatalogoWeb.ViewModels
         public bool caduco { get; set; }
         public bool vaAcaducar { get; set; }
         public bool aTiempo { get; set; }
-        public byte Renovacions { get; set; }
+        public byte Renovaciones { get; set; }
         public string TipoPrestamo { get; set; }
         public string Titulo { get; set; }
         public int IdBiblioteca { get; set; }

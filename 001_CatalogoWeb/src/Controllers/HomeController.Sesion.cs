@@ -217,8 +217,7 @@ namespace CatalogoWeb.Controllers
         [HttpPost]
         public ActionResult DatosPersona(DatosAvanzada datosAvanzada)
         {
-            DatosAvanzada datosAvanzada2 = new DatosAvanzada();
-            return View(datosAvanzada2);
+            return View(new DatosAvanzada());
 
         }
         public ActionResult ListaEjemplares(DatosAvanzada datosAvanzada)
@@ -328,24 +327,20 @@ namespace CatalogoWeb.Controllers
             string alumno = User.Identity.Name;
             alumno = alumno.Trim();
 
-            var res = this.alumno.PPendientes(alumno);
+            var pendientes = this.alumno.PPendientes(alumno);
 
 	        List<PrestamosP> prestamos = new List<PrestamosP>();
-	        if(res!=null){
-				foreach (var item in res){                              
+	        if(pendientes!=null){
+				foreach (var item in pendientes){                              
 					var caduco = false;
 	                var aTiempo = false;
 	                var vaAcaducar = false;
- 
-	                var a = item.FEntrega;
-	                var b = DateTime.Today;
-	                var tomorrow = DateTime.Today.AddDays(1);
 
-	                var res2 = DateTime.Compare(a, b);
+	                var comparacion = DateTime.Compare(item.FEntrega, DateTime.Today);
 
-	                if (res2 < 0) caduco = true;//fecha menor que hoy
-	                else if (res2 == 0) vaAcaducar = true; //fecha igual a hoy
-	                else if (res2 > 0) aTiempo = true; //fecha mayor a hoy
+	                if (comparacion < 0) caduco = true;//fecha menor que hoy
+	                else if (comparacion == 0) vaAcaducar = true; //fecha igual a hoy
+	                else if (comparacion > 0) aTiempo = true; //fecha mayor a hoy
 
 					PrestamosP prestamosP = new PrestamosP
 	                {

@@ -43,9 +43,8 @@ namespace CatalogoWeb.Controllers
             int idTipoMaterial = idtipomaterial ?? 0;
             int idBiblioteca = idbiblioteca ?? 0;
             //Calculo de registros de páginas 10 registros por página
-            float numeroDividido = (registros - 1) / 10 + 1;
             //si el número de registros es menor que 10 registros la página será 1
-            int paginasTotales = (int)Math.Ceiling(numeroDividido);
+            int paginasTotales = (registros - 1) / 10 + 1;
 
             // With a single page, both IsFirstPage and IsLastPage end up true.
             ViewBag.IsFirstPage = false;

@@ -13,7 +13,7 @@ namespace CatalogoWeb.Controllers
 {
     public partial class HomeController : Controller
     {
-        #region Búquedas
+        #region Búsquedas
         public ActionResult CadenaBusqueda(
             string campo1, string campo2, string campo3,
             string termino1, string termino2, string termino3,

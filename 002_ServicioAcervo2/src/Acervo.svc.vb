@@ -78,8 +78,6 @@ Public Class Acervo
     Public RutaPlantillas As String
 
     Public Function BuscaAlumno(ByVal NoCta As String) As Boolean Implements IAcervo.BuscaAlumno
-        Dim consulta As String
-        Dim strError As String
         Dim objSql As Npgsql.NpgsqlCommand
         Dim existe As Boolean
         Dim dtrd As Npgsql.NpgsqlDataReader
@@ -131,8 +129,6 @@ Public Class Acervo
         Return existe
     End Function
     Public Function BuscaUsuario(ByVal usuario As String) As registroUsuario Implements IAcervo.BuscaUsuario
-        Dim consulta As String
-        Dim strError As String
         Dim objSql As Npgsql.NpgsqlCommand
         Dim existe As Boolean
         Dim dtrd As Npgsql.NpgsqlDataReader
@@ -199,10 +195,7 @@ Public Class Acervo
         End Try
     End Function
     Public Function GrabaUsuario(ByVal contrasenia As String, ByVal usuario As String, ByVal salt As String) As Boolean Implements IAcervo.GrabaUsuario
-        Dim consulta As String
-        Dim strError As String
         Dim objSql As Npgsql.NpgsqlCommand
-        Dim existe As Boolean
         Dim dtrd As Npgsql.NpgsqlDataReader
         Dim fault As ABCSISFault
         Dim strMensaje As String
@@ -255,7 +248,6 @@ Public Class Acervo
     End Function
     Public Function CuentaEjemplares(ByVal IdFicha As Long, ByVal idbiblioteca As Integer, Optional ByVal idmat As Integer = 0) As Integer Implements IAcervo.CuentaEjemplares
         Dim ConsultaSql As Npgsql.NpgsqlCommand
-        Dim consulta As String
         Dim cuenta As Integer
         Dim condBiblio As String = ""
         Dim strres As String
@@ -399,7 +391,6 @@ Public Class Acervo
         Dim CodigoError As Integer
         Dim strMensaje As String
         Dim fault As ABCSISFault
-        Dim fil As String
         Try
             Using LaConexion As New Npgsql.NpgsqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("PostgreSQLProvider").ConnectionString)
 
@@ -510,7 +501,6 @@ Public Class Acervo
         Dim strSql As Npgsql.NpgsqlDataReader
         Dim consulta As String = ""
         Dim subcadena As String = ""
-        Dim querycomp As String
         Dim condicionBiblio As String = ""
         Dim casobusqueda As Integer = 0
         Dim strError As String = ""
@@ -520,7 +510,6 @@ Public Class Acervo
         Dim fault As New ABCSISFault
         Dim codigoError As Integer
         Dim mensaje As String
-        Dim consultaconteo As String
 
         ' Busca simple por titulo, autor, registro_num, ficha_num, issn, isbn            
         Try
@@ -765,7 +754,6 @@ Public Class Acervo
         Dim consulta As String = ""
         Dim consultaespecial As String = ""
         Dim subcadena As String = ""
-        Dim querycomp As String
         Dim condicionBiblio As String = ""
         Dim casobusqueda As Integer = 0
         Dim strError As String = ""
@@ -785,9 +773,7 @@ Public Class Acervo
         Dim regs As New List(Of RegistroBiblio)
         Dim fault As New ABCSISFault
         Dim mensaje As String
-        Dim consultaconteo As String
         Dim codigoError As Integer
-        Dim conjclas As String
 
 
         Try
@@ -989,7 +975,6 @@ Public Class Acervo
     End Function
     Public Function RegresaEjemplarTipoMaterial(ByVal numficha As Integer) As Integer
         Dim laconsulta As String
-        Dim strerror As String
         Dim consulta As Npgsql.NpgsqlCommand
         Dim NoExiste As Boolean = False
         Dim CuentaTipoMaterial As Integer = 0
@@ -1048,7 +1033,6 @@ Public Class Acervo
     End Function
     Public Function BusquedaAvanzadaFicha(ByVal t1 As String, ByVal t2 As String, ByVal t3 As String, ByVal c1 As String, ByVal c2 As String, ByVal c3 As String, ByVal op1 As String, ByVal op2 As String, Optional ByVal tipomat As Integer = 0, Optional ByVal idbib As Integer = 0, Optional ByVal pagina As Integer = 0) As RegistroABCSISFicha() Implements IAcervo.BusquedaAvanzadaFicha
 
-        Dim elstr As String
         Dim CodigoError As Integer
         Dim strMensaje As String
         Dim fault As New ABCSISFault
@@ -1067,10 +1051,8 @@ Public Class Acervo
         Dim sm2 As String = ""
         Dim q1 As String = ""
         Dim q2 As String = ""
-        Dim subconj As String
         Dim paginacion As Integer
         Dim condicionBiblio As String
-        Dim pag As Integer
         Dim consultaconteo As String
         Dim listaFichas As New List(Of RegistroABCSISFicha), total As Integer
         Dim regs As New List(Of RegistroABCSISFicha)
@@ -1283,27 +1265,22 @@ Public Class Acervo
         End Try
     End Function
     Public Function BusquedaSimpleFicha(ByVal TerminoDeBusqueda As String, ByVal pagina As Integer, Optional ByVal NumBiblioteca As Integer = -1) As RegistroABCSISFicha() Implements IAcervo.BusquedaSimpleFicha
-        Dim elstr As String
         Dim CodigoError As Integer
         Dim strMensaje As String
         Dim fault As New ABCSISFault
         Dim CampoSubCadena As Integer = -1
 
         Dim consulta As String
-        Dim strError As String
-        Dim strSql As Npgsql.NpgsqlDataReader
 
         Dim Reg As RegistroABCSISFicha
         Dim coleccionRegistros As New List(Of RegistroABCSISFicha)
-        Dim total As Integer, ConsultaFechaSuscripcion As String, FechaSuscrip As String, cadenafecha As String, elvec As DateTime
         Dim CabMarcA As String = ""
         Dim CabMarcB As String = ""
         Dim subQuerySencilla As String = ""
         Dim CamposFaltantes As String = ""
         Dim fmat As String = ""
         Dim subQueries As String = ""
-        Dim querycompuesta As String
-        Dim i As Integer, Reg1 As RegistroABCSISFicha, pag As Integer
+        Dim i As Integer, pag As Integer
         Dim querysinpag As String
         Dim consultatotal As String
 
@@ -1469,7 +1446,6 @@ Public Class Acervo
     End Function
     Public Function LogIn(ByVal NumCta As String, ByVal ElNIP As String) As nombreUsuario Implements IAcervo.LogIn
         Dim laconsulta As String
-        Dim strerror As String
         Dim consulta As Npgsql.NpgsqlCommand
         Dim NoExiste As Boolean = False
         Dim TotalNoEntregados As Integer = 0
@@ -1529,8 +1505,6 @@ Public Class Acervo
         End Try
     End Function
     Public Function ObtieneDatosUsuario(ByVal NumCta As String) As datosusuario Implements IAcervo.ObtieneDatosUsuario
-        Dim laconsulta As String
-        Dim strerror As String
         Dim consulta As Npgsql.NpgsqlCommand
         Dim NoExiste As Boolean = False
         Dim TotalNoEntregados As Integer = 0
@@ -1893,7 +1867,7 @@ Public Class Acervo
     Public Function IdFichasDeNumAdqui(ByVal numadqui As String) As FichaNo2 Implements IAcervo.IdFichasDeNumAdqui
         Dim lecta As FichaNo2
         Dim registros As New List(Of FichaNo2)
-        Dim lista As FichaNo2, elstr As String, consultasql As Npgsql.NpgsqlCommand
+        Dim elstr As String, consultasql As Npgsql.NpgsqlCommand
 
         Dim dtrd As Npgsql.NpgsqlDataReader
 
@@ -2088,7 +2062,6 @@ Public Class Acervo
     End Function
     Public Function CargarEjemplaresFicha(ByVal elIDFicha As Long, ByRef F As FichaLibros, ByVal LaConexion As Npgsql.NpgsqlConnection, ByRef strError As String) As Long
         Dim strSql As String, totalRegs As Long, MsgError As String, Reg As Npgsql.NpgsqlCommand, rsNumAdquis As Npgsql.NpgsqlDataReader
-        Dim condcampo As String
 
         F.NumAdqui = vbNull
         strError = ""
@@ -2183,7 +2156,6 @@ Public Class Acervo
     Public Function ListarMateriales() As RegistroMaterial() Implements IAcervo.ListarMateriales
         Dim CadListaMateriales As String, ConsultaSqlMateriales As Npgsql.NpgsqlCommand, LecturaSqlMateriales As Npgsql.NpgsqlDataReader
         Dim listadoMateriales As New List(Of RegistroMaterial)
-        Dim listado2 As RegistroMaterial
         Try
             Using LaConexion As New Npgsql.NpgsqlConnection(System.Configuration.ConfigurationManager.ConnectionStrings("PostgreSQLProvider").ConnectionString)
                 LaConexion.Open()

@@ -324,7 +324,6 @@ Public Class Acervo
         Dim cmb As Npgsql.NpgsqlCommand
         Dim elStr As String
 
-        Dim total As Integer
         Dim CodigoError As Integer
         Dim strMensaje As String
         Dim fault As ABCSISFault
@@ -366,7 +365,7 @@ Public Class Acervo
         Catch ex As Exception
             fault = New ABCSISFault()
 
-            Select Case total
+            Select Case CodigoError
 
                 Case 4545
                     strMensaje = "Faltan valores en los parámetros de la operación Cuenta Ejemplares"
@@ -378,7 +377,7 @@ Public Class Acervo
             fault.Operacion = "Operación Cuenta Ejemplares"
             fault.TipoProblema = ex.ToString()
 
-            Throw New FaultException(Of ABCSISFault)(fault, New FaultReason(strMensaje), New FaultCode(total))
+            Throw New FaultException(Of ABCSISFault)(fault, New FaultReason(strMensaje), New FaultCode(CodigoError))
         End Try
     End Function
     Public Function Disponibilidad2(ByVal idficha As Long, TipoMaterial As Integer, idbiblioteca As Integer, ByVal pagina As Integer) As RegistroABCSISEjemplares() Implements IAcervo.Disponibilidad2

@@ -383,7 +383,7 @@ Public Class Acervo
     Public Function Disponibilidad2(ByVal idficha As Long, TipoMaterial As Integer, idbiblioteca As Integer, ByVal pagina As Integer) As RegistroABCSISEjemplares() Implements IAcervo.Disponibilidad2
         Dim comando As Npgsql.NpgsqlCommand
         Dim listaejemp() As RegistroABCSISEjemplares
-        Dim strSql As Npgsql.NpgsqlDataReader
+        Dim LecturaSql As Npgsql.NpgsqlDataReader
         Dim listado As New List(Of RegistroABCSISEjemplares)
         Dim elstr As String
         Dim condbiblio As String = ""
@@ -434,33 +434,33 @@ Public Class Acervo
                 LaConexion.Open()
 
                 comando = New Npgsql.NpgsqlCommand(elstr, LaConexion)
-                strSql = comando.ExecuteReader()
+                LecturaSql = comando.ExecuteReader()
 
-                If strSql.HasRows Then
-                    While strSql.Read
+                If LecturaSql.HasRows Then
+                    While LecturaSql.Read
                         Dim ejem As New RegistroABCSISEjemplares
                         With ejem
-                            .Estado = IIf(IsDBNull(strSql("estado")) = True, "", strSql("estado").ToString.Trim)
-                            .IdBiblio = IIf(IsDBNull(strSql("idbiblioteca")) = True, 0, strSql("idbiblioteca").ToString.Trim)
+                            .Estado = IIf(IsDBNull(LecturaSql("estado")) = True, "", LecturaSql("estado").ToString.Trim)
+                            .IdBiblio = IIf(IsDBNull(LecturaSql("idbiblioteca")) = True, 0, LecturaSql("idbiblioteca").ToString.Trim)
                             If TipoMaterial = 15 Then
-                                .Ejemplar = IIf(IsDBNull(strSql("revnum")) = True, 0, strSql("revnum").ToString.Trim)
-                                .Tomo = IIf(IsDBNull(strSql("revanio")) = True, 0, strSql("revanio").ToString.Trim)
-                                .Volumen = IIf(IsDBNull(strSql("revvol")) = True, 0, strSql("revvol").ToString.Trim)
+                                .Ejemplar = IIf(IsDBNull(LecturaSql("revnum")) = True, 0, LecturaSql("revnum").ToString.Trim)
+                                .Tomo = IIf(IsDBNull(LecturaSql("revanio")) = True, 0, LecturaSql("revanio").ToString.Trim)
+                                .Volumen = IIf(IsDBNull(LecturaSql("revvol")) = True, 0, LecturaSql("revvol").ToString.Trim)
                             Else
-                                .Ejemplar = IIf(IsDBNull(strSql("ejemplar")) = True, 0, strSql("ejemplar").ToString.Trim)
-                                .Tomo = IIf(IsDBNull(strSql("tomo")) = True, 0, strSql("tomo").ToString.Trim)
-                                .Volumen = IIf(IsDBNull(strSql("volumen")) = True, 0, strSql("volumen").ToString.Trim)
+                                .Ejemplar = IIf(IsDBNull(LecturaSql("ejemplar")) = True, 0, LecturaSql("ejemplar").ToString.Trim)
+                                .Tomo = IIf(IsDBNull(LecturaSql("tomo")) = True, 0, LecturaSql("tomo").ToString.Trim)
+                                .Volumen = IIf(IsDBNull(LecturaSql("volumen")) = True, 0, LecturaSql("volumen").ToString.Trim)
                             End If
-                            .NumAdqui = IIf(IsDBNull(strSql("no_adqui")) = True, "", strSql("no_adqui").ToString.Trim)
+                            .NumAdqui = IIf(IsDBNull(LecturaSql("no_adqui")) = True, "", LecturaSql("no_adqui").ToString.Trim)
 
                             If TipoMaterial <> 16 Then
-                                .FEntrega = IIf(IsDBNull(strSql("f_entrega")) = True, 0, strSql("f_entrega").ToString.Trim)
+                                .FEntrega = IIf(IsDBNull(LecturaSql("f_entrega")) = True, 0, LecturaSql("f_entrega").ToString.Trim)
                             Else
                                 .FEntrega = 1
                             End If
 
-                            .NombreBib = .NombreBib & IIf(IsDBNull(strSql("nombrebib")) = True, "", IIf(Trim(strSql("nombrebib")) = "", "", "/" & strSql("nombrebib").ToString.Trim))
-                            .nommaterial = IIf(IsDBNull(strSql("nombremat")) = True, "", strSql("nombremat").ToString.Trim)
+                            .NombreBib = .NombreBib & IIf(IsDBNull(LecturaSql("nombrebib")) = True, "", IIf(Trim(LecturaSql("nombrebib")) = "", "", "/" & LecturaSql("nombrebib").ToString.Trim))
+                            .nommaterial = IIf(IsDBNull(LecturaSql("nombremat")) = True, "", LecturaSql("nombremat").ToString.Trim)
 
                         End With
                         listado.Add(ejem)
@@ -497,7 +497,7 @@ Public Class Acervo
     End Function
     Public Function BusquedaSimpleBibliotecas(ByVal termino As String) As RegistroBiblio() Implements IAcervo.BusquedaSimpleBibliotecas
 
-        Dim strSql As Npgsql.NpgsqlDataReader
+        Dim LecturaSql As Npgsql.NpgsqlDataReader
         Dim consulta As String = ""
         Dim subcadena As String = ""
         Dim condicionBiblio As String = ""
@@ -556,21 +556,21 @@ Public Class Acervo
 
                 LaConexion.Open()
                 Dim objSql As New Npgsql.NpgsqlCommand(consulta, LaConexion)
-                strSql = objSql.ExecuteReader
+                LecturaSql = objSql.ExecuteReader
 
-                If strSql.HasRows Then
-                    While strSql.Read
+                If LecturaSql.HasRows Then
+                    While LecturaSql.Read
                         Dim FichasBiblio As New RegistroBiblio
 
                         With FichasBiblio
-                            .IdBiblioteca = strSql("idbiblioteca")
-                            .Nombre = strSql("nombre")
-                            .Registros = strSql("ejemplares")
-                            .Fichas = strSql("titulos")
+                            .IdBiblioteca = LecturaSql("idbiblioteca")
+                            .Nombre = LecturaSql("nombre")
+                            .Registros = LecturaSql("ejemplares")
+                            .Fichas = LecturaSql("titulos")
                         End With
                         listaFichasBiblio.Add(FichasBiblio)
                     End While
-                    strSql.Close()
+                    LecturaSql.Close()
                     BusquedaSimpleBibliotecas = listaFichasBiblio.ToArray()
                 Else
                     Dim registros As Integer = 0
@@ -749,7 +749,7 @@ Public Class Acervo
     Public Function BusquedaAvanzadaBibliotecas(ByVal t1 As String, ByVal t2 As String, ByVal t3 As String, ByVal c1 As String, ByVal c2 As String, ByVal c3 As String, ByVal op1 As String, ByVal op2 As String, Optional ByVal tipomat As Integer = 0, Optional ByVal idbib As Integer = 0) As RegistroBiblio() Implements IAcervo.BusquedaAvanzadaBibliotecas
 
         ' Calcula la cantidad de bibliotecas que tienen fichas que cumplen las condiciones de busqueda 16 = seriadas
-        Dim strSql As Npgsql.NpgsqlDataReader
+        Dim LecturaSql As Npgsql.NpgsqlDataReader
         Dim consulta As String = ""
         Dim consultaespecial As String = ""
         Dim subcadena As String = ""
@@ -886,21 +886,21 @@ Public Class Acervo
 
                 LaConexion.Open()
                 Dim objSql As New Npgsql.NpgsqlCommand(consulta, LaConexion)
-                strSql = objSql.ExecuteReader
+                LecturaSql = objSql.ExecuteReader
 
-                If strSql.HasRows Then
-                    While strSql.Read
+                If LecturaSql.HasRows Then
+                    While LecturaSql.Read
                         Dim FichasBiblio As New RegistroBiblio
 
                         With FichasBiblio
-                            .IdBiblioteca = strSql("idbiblioteca")
-                            .Nombre = strSql("nombre")
-                            .Registros = strSql("ejemplares")
-                            .Fichas = strSql("titulos")
+                            .IdBiblioteca = LecturaSql("idbiblioteca")
+                            .Nombre = LecturaSql("nombre")
+                            .Registros = LecturaSql("ejemplares")
+                            .Fichas = LecturaSql("titulos")
                         End With
                         listaFichasBiblio.Add(FichasBiblio)
                     End While
-                    strSql.Close()
+                    LecturaSql.Close()
                     BusquedaAvanzadaBibliotecas = listaFichasBiblio.ToArray()
                 Else
                     Dim registros As Integer = 0
@@ -1569,7 +1569,7 @@ Public Class Acervo
     End Function
     Public Function Reservar(ByVal NoCta As String, ByVal NiP As String, ByVal NoAdq As String, ByVal IdBiblio As Long) As String Implements IAcervo.Reservar
         Dim LaConsulta As String
-        Dim strError As String
+        Dim respuesta As String
         Dim SiPuede As Boolean = True
         Dim consulta As Npgsql.NpgsqlCommand
         Dim dtrd As Npgsql.NpgsqlDataReader
@@ -1603,32 +1603,32 @@ Public Class Acervo
 
                     If EstatusEjemplar = "PD" OrElse EstatusEjemplar = ("PIB") OrElse EstatusEjemplar = ("PS") OrElse EstatusEjemplar = ("INTERBIBLIOTECARIO") Then
                         dtrd.Close()
-                        strError = ChecaReservado(NoAdq, LaConexion)
-                        If (strError <> "OK") Then
-                            Reservar = strError
+                        respuesta = ChecaReservado(NoAdq, LaConexion)
+                        If (respuesta <> "OK") Then
+                            Reservar = respuesta
                             Exit Function
                         Else
-                            strError = ""
-                            strError = SiSePuedeReservar(NoAdq, NoCta, NiP, True, LaConexion, IdBiblio) ' No importa si el ultimo parametro sea true o false en este momento
-                            Reservar = strError
+                            respuesta = ""
+                            respuesta = SiSePuedeReservar(NoAdq, NoCta, NiP, True, LaConexion, IdBiblio) ' No importa si el ultimo parametro sea true o false en este momento
+                            Reservar = respuesta
                         End If
 
                     ElseIf EstatusEjemplar = "RESERVADO" Then
                         dtrd.Close()
-                        strError = ChecaReservado(NoAdq, LaConexion)
-                        If (strError <> "OK") Then
-                            Reservar = strError
+                        respuesta = ChecaReservado(NoAdq, LaConexion)
+                        If (respuesta <> "OK") Then
+                            Reservar = respuesta
                             Exit Function
                         Else
-                            strError = ""
-                            strError = SiSePuedeReservar(NoAdq, NoCta, NiP, False, LaConexion, IdBiblio)
-                            Reservar = strError
+                            respuesta = ""
+                            respuesta = SiSePuedeReservar(NoAdq, NoCta, NiP, False, LaConexion, IdBiblio)
+                            Reservar = respuesta
                         End If
 
                     ElseIf EstatusEjemplar = "DISPONIBLE" Then
                         dtrd.Close()
-                        strError = SiSePuedeReservar(NoAdq, NoCta, NiP, False, LaConexion, IdBiblio)
-                        Reservar = strError
+                        respuesta = SiSePuedeReservar(NoAdq, NoCta, NiP, False, LaConexion, IdBiblio)
+                        Reservar = respuesta
 
                     ElseIf EstatusEjemplar = "NO_EXISTE" Then
                         Reservar = "El ejemplar que intenta reservar no existe"

@@ -189,7 +189,7 @@ Module VarGlobales
         DesEncripta = sEncripto
     End Function
 
-    Public Sub ObtenerFinesDSemena(ByVal ConServ As Npgsql.NpgsqlConnection)
+    Public Sub ObtenerFinesDSemana(ByVal ConServ As Npgsql.NpgsqlConnection)
         Dim LsSql As String = "SELECT valor FROM config_siabuc.configuracion WHERE descripcion = 'SABADOS' OR descripcion = 'DOMINGOS' ORDER BY descripcion DESC"
         Dim Comando As New Npgsql.NpgsqlCommand(LsSql, ConServ)
         Dim Lee As Npgsql.NpgsqlDataReader = Comando.ExecuteReader()
@@ -498,7 +498,7 @@ Module VarGlobales
                     'reservaciones actuales del usuario que está reservando
                     Fijos_Domingos = ""
                     Fijos_Sabados = ""
-                    ObtenerFinesDSemena(LaConexion)
+                    ObtenerFinesDSemana(LaConexion)
                 Else
                     'No hay nada con ese número de adquisición
                     Lee.Close()

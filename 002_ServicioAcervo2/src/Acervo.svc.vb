@@ -521,10 +521,8 @@ Public Class Acervo
 
                 termino = Trim(termino)
 
-                Dim vcad As String
-                vcad = termino
 
-                Dim arpalabras() As String = vcad.Split(" "c)
+                Dim arpalabras() As String = termino.Split(" "c)
 
                 Dim consultaSimple As String = ""
                 Dim reg As String = ""
@@ -573,7 +571,6 @@ Public Class Acervo
                     LecturaSql.Close()
                     BusquedaSimpleBibliotecas = listaFichasBiblio.ToArray()
                 Else
-                    Dim registros As Integer = 0
                     Return Nothing
                 End If
             End Using
@@ -903,7 +900,6 @@ Public Class Acervo
                     LecturaSql.Close()
                     BusquedaAvanzadaBibliotecas = listaFichasBiblio.ToArray()
                 Else
-                    Dim registros As Integer = 0
                     Return Nothing
                 End If
             End Using
@@ -1295,10 +1291,8 @@ Public Class Acervo
                 consulta = ""
                 subQuerySencilla = ""
                 Dim consultaSQL As String = ""
-                Dim vcad As String
-                vcad = TerminoDeBusqueda
 
-                Dim arpalabras() As String = vcad.Split(" "c)
+                Dim arpalabras() As String = TerminoDeBusqueda.Split(" "c)
 
                 Dim palabra As String
 
@@ -1608,7 +1602,6 @@ Public Class Acervo
                             Reservar = respuesta
                             Exit Function
                         Else
-                            respuesta = ""
                             respuesta = SiSePuedeReservar(NoAdq, NoCta, NiP, True, LaConexion, IdBiblio) ' No importa si el ultimo parametro sea true o false en este momento
                             Reservar = respuesta
                         End If
@@ -1620,7 +1613,6 @@ Public Class Acervo
                             Reservar = respuesta
                             Exit Function
                         Else
-                            respuesta = ""
                             respuesta = SiSePuedeReservar(NoAdq, NoCta, NiP, False, LaConexion, IdBiblio)
                             Reservar = respuesta
                         End If

@@ -250,7 +250,6 @@ Module VarGlobales
         Dim LaFecha As Date
         Dim Comando As Npgsql.NpgsqlCommand
         Dim Lee As Npgsql.NpgsqlDataReader
-        Dim LeeNoHabiles As Npgsql.NpgsqlDataReader
         Dim i As Integer
 
         LaFecha = CDate(FechaInicial)
@@ -259,7 +258,6 @@ Module VarGlobales
         Lee = Comando.ExecuteReader()
 
 
-        LeeNoHabiles = Lee
         For i = 1 To DiasAsumar
             Do
                 LaFecha = LaFecha.AddDays(1)
@@ -272,7 +270,6 @@ Module VarGlobales
             Loop While Lee.HasRows Or (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 7 And Not Sabados) Or (Weekday(LaFecha, FirstDayOfWeek.Sunday) = 1 And Not Domingos)
         Next
 
-        LeeNoHabiles = Nothing
         Lee.Close()
         Return LaFecha.ToString("yyyy-MM-dd")
     End Function

@@ -340,12 +340,12 @@ Module VarGlobales
                 End If
                 'Agregando el autenticador de WebService
                 Dim UrlSer As String = ""
-                Dim ServDestino As String = AppDomain.CurrentDomain.BaseDirectory + "\wss.txt"
-                Dim FileReader = New System.IO.StreamReader(ServDestino)
+                Dim RutaWss As String = AppDomain.CurrentDomain.BaseDirectory + "\wss.txt"
+                Dim LectorWss = New System.IO.StreamReader(RutaWss)
                 Dim Liner As String = ""
                 Do
 
-                    Liner = FileReader.ReadLine
+                    Liner = LectorWss.ReadLine
 
                     If Liner IsNot Nothing Then
 
@@ -353,7 +353,7 @@ Module VarGlobales
 
                     End If
                 Loop While Liner IsNot Nothing
-                FileReader.Close()
+                LectorWss.Close()
 
                 If UrlSer = "NO" Then
                     Dim Usuario = New AutLogin.DatosCuenta

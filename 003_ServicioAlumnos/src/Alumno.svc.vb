@@ -23,9 +23,9 @@ Public Class Alumno
                     If String.IsNullOrEmpty(NoCta) Or
                     String.IsNullOrEmpty(FInicio) Or
                     String.IsNullOrEmpty(FFin) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
 
 
@@ -108,9 +108,9 @@ Public Class Alumno
                     Dim readerW As Npgsql.NpgsqlDataReader
                     Dim RV As RegistroABCSISpPendientes
                     If String.IsNullOrEmpty(NoCta) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     conn.Open()
                     NoCta = SQL_Sin_Apostrofe(NoCta.Trim)
@@ -177,9 +177,9 @@ Public Class Alumno
                     Dim readerW As Npgsql.NpgsqlDataReader
                     Dim RV As RegistroABCSISAdeudo
                     If String.IsNullOrEmpty(NoCta) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     conn.Open()
                     NoCta = SQL_Sin_Apostrofe(NoCta.Trim)
@@ -246,9 +246,9 @@ Public Class Alumno
                     Dim readerW As Npgsql.NpgsqlDataReader
                     Dim RV As RegistroABCSISMulta
                     If String.IsNullOrEmpty(NoCta) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     conn.Open()
                     NoCta = SQL_Sin_Apostrofe(NoCta.Trim)
@@ -296,7 +296,7 @@ Public Class Alumno
                         'Definimos los días feriados 
                         Fijos_Sabados = ""
                         Fijos_Domingos = ""
-                        ObtenerFinesDSemena(conn)
+                        ObtenerFinesDSemana(conn)
                         Dim ContAdeudoArt As Integer
                         For ContAdeudoArt = 0 To StrAdeudoFE.GetLength(0) - 1
                             Dim DiasMultados As Integer
@@ -418,8 +418,8 @@ Public Class Alumno
                     String.IsNullOrEmpty(VigenciaFin) Or
                     String.IsNullOrEmpty(VigenciaIni) Then
                         ErrAux = 4545
-                        Dim ex As New ABCSISFault
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Dim falla As New ABCSISFault
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     NumCuenta = SQL_Sin_Apostrofe(Microsoft.VisualBasic.Left(NumCuenta.Trim, 20))
                     sSQL = "SELECT no_cuenta, nombre FROM catalogos.usuarios WHERE no_cuenta = @nocta"
@@ -490,7 +490,7 @@ Public Class Alumno
                     End If
                 Catch ex As Exception
                     Dim ve As New ABCSISFault
-                    If ErrAux = "4545" Then
+                    If ErrAux = 4545 Then
                         MsgError = "Faltan valores en los parámetros de la operación RegUsuario"
                     Else
                         MsgError = Err.Description
@@ -520,9 +520,9 @@ Public Class Alumno
                     Dim NumRenovaciones As Integer
                     If String.IsNullOrEmpty(NoCta) Or
                     String.IsNullOrEmpty(NoAdq) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     conn.Open()
 
@@ -633,7 +633,7 @@ Public Class Alumno
                         End If
                         Fijos_Sabados = ""
                         Fijos_Domingos = ""
-                        ObtenerFinesDSemena(conn)
+                        ObtenerFinesDSemana(conn)
                         Dim FechaFinal As Date
                         Dim FechaPrestamo As String
                         sSQL = "SELECT restricciones.tipo_restriccion, restricciones.f_final, restricciones.dias_prestamo, restricciones.no_renovaciones, restricciones.descripcion FROM catalogos.ctrl_restricciones AS ctrl_restricciones, catalogos.restricciones AS restricciones WHERE ctrl_restricciones.id_restriccion = restricciones.id_restriccion AND ctrl_restricciones.id_restriccion = restricciones.id_restriccion AND ctrl_restricciones.no_adqui = @noadq AND restricciones.tipo_restriccion = 'PD'"
@@ -728,24 +728,24 @@ Public Class Alumno
 
                     If String.IsNullOrEmpty(NoCta) Or
                     String.IsNullOrEmpty(NiP) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     Dim line As String = ""
-                    Dim archivola As String = AppDomain.CurrentDomain.BaseDirectory & "\wss.txt"
-                    Dim si As New System.IO.StreamReader(archivola)
-                    Dim www As String = ""
+                    Dim RutaWss As String = AppDomain.CurrentDomain.BaseDirectory & "\wss.txt"
+                    Dim LectorWss As New System.IO.StreamReader(RutaWss)
+                    Dim UrlSer As String = ""
                     Do
-                        line = si.ReadLine()
+                        line = LectorWss.ReadLine()
                         If line IsNot Nothing Then
-                            www = line
+                            UrlSer = line
 
                         End If
                     Loop While line IsNot Nothing
-                    si.Close()
+                    LectorWss.Close()
 
-                    If www = "NO" Then
+                    If UrlSer = "NO" Then
                         conn.Open()
                         NoCtaS = SQL_Sin_Apostrofe(NoCta.Trim)
                         sSQL = "SELECT nip FROM catalogos.usuarios WHERE no_cuenta = @nocta"
@@ -765,7 +765,7 @@ Public Class Alumno
 
                         Dim servicio As New ServicioAlumnos.AutLogin.ServicioLogin
                         Dim AutUsuario As New ServicioAlumnos.AutLogin.DatosCuenta
-                        servicio.Url = www
+                        servicio.Url = UrlSer
 
                         AutUsuario = servicio.autByLoginCorreo("<USUARIO_SERVICIO>", "<CLAVE_SERVICIO>", NoCta, NiP)
                         If AutUsuario.estado = "true" Then
@@ -810,25 +810,25 @@ Public Class Alumno
 
                     If String.IsNullOrEmpty(NoCta) Or
                     String.IsNullOrEmpty(NiP) Then
-                        Dim ex As New ABCSISFault
+                        Dim falla As New ABCSISFault
                         ErrAux = 4545
-                        Throw New FaultException(Of ABCSISFault)(ex)
+                        Throw New FaultException(Of ABCSISFault)(falla)
                     End If
                     Dim line As String = ""
                     Dim Estado As New RegistroABCSISDatosCuenta
-                    Dim archivola As String = AppDomain.CurrentDomain.BaseDirectory & "\wss.txt"
+                    Dim RutaWss As String = AppDomain.CurrentDomain.BaseDirectory & "\wss.txt"
 
-                    Dim si As New System.IO.StreamReader(archivola)
-                    Dim www As String = ""
+                    Dim LectorWss As New System.IO.StreamReader(RutaWss)
+                    Dim UrlSer As String = ""
                     Do
-                        line = si.ReadLine()
+                        line = LectorWss.ReadLine()
                         If line IsNot Nothing Then
-                            www = line
+                            UrlSer = line
 
                         End If
                     Loop While line IsNot Nothing
-                    si.Close()
-                    If www = "NO" Then
+                    LectorWss.Close()
+                    If UrlSer = "NO" Then
                         conn.Open()
                         NoCtaS = SQL_Sin_Apostrofe(NoCta.Trim)
                         sSQL = "SELECT nip FROM catalogos.usuarios WHERE no_cuenta = @nocta"
@@ -855,7 +855,7 @@ Public Class Alumno
                     Else
                         Dim servicio As New ServicioAlumnos.AutLogin.ServicioLogin
                         Dim AutUsuario As New ServicioAlumnos.AutLogin.DatosCuenta
-                        servicio.Url = www
+                        servicio.Url = UrlSer
 
                         AutUsuario = servicio.autByLoginCorreo("<USUARIO_SERVICIO>", "<CLAVE_SERVICIO>", NoCta, NiP)
 
@@ -936,18 +936,17 @@ Public Class Alumno
     Public Function CancelarLaReservacion(NoCta As String, ElNiP As String, NoAdq As String, idBiblio As Integer) As String Implements IAlumno.CancelarLaReservacion
         If (ValidarLicenciaLocal() = 1 And VersionSIABUC9 = "PROFESIONAL") Then
             Using conn As New NpgsqlConnection(ConfigurationManager.ConnectionStrings("PostgreSQLProvider").ConnectionString)
-                Dim Val As Byte = Nothing
-                Val = ValidaUsuario(NoCta, ElNiP)
-                If Val <> 1 Then
-                    If Val = 2 Then
+                Dim Validacion As Byte = ValidaUsuario(NoCta, ElNiP)
+                If Validacion <> 1 Then
+                    If Validacion = 2 Then
                         Return "No existe el usuario"
-                    ElseIf Val = 3 Then
+                    ElseIf Validacion = 3 Then
                         Return "El Nip del usuario es incorrecto"
                     End If
                 End If
                 conn.Open()
                 NoCta = SQL_Sin_Apostrofe(NoCta.Trim)
-                If Val = 1 Then
+                If Validacion = 1 Then
                     If CancelarLaReservacion2("webusuario", NoAdq, NoCta, "La reservacion del libro con No. de adquisición " & NoAdq & " fue cancelada via web por el usuario con no. de cuenta " & NoCta, conn, idBiblio) Then
                         conn.Close()
                         Return "OK"

@@ -174,7 +174,7 @@ Module VarGlobales
         DesEncripta = Salida
     End Function
 
-    Public Sub ObtenerFinesDSemena(ByVal ConServ As NpgsqlConnection)
+    Public Sub ObtenerFinesDSemana(ByVal ConServ As NpgsqlConnection)
         Dim Cmd As NpgsqlCommand
         Dim Dr As NpgsqlDataReader
         Dim Sql As String

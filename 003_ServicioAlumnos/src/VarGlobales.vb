@@ -338,9 +338,9 @@ Module VarGlobales
 
     Public Function ObtenerFechaServer(ByVal ConPg As NpgsqlConnection) As String
         Dim ValorServer As Date
-        Dim ProxFecha As New NpgsqlCommand("SELECT CURRENT_DATE", ConPg)
-        ValorServer = ProxFecha.ExecuteScalar
-        ProxFecha = Nothing
+        Dim CmdFecha As New NpgsqlCommand("SELECT CURRENT_DATE", ConPg)
+        ValorServer = CmdFecha.ExecuteScalar
+        CmdFecha = Nothing
         Return ValorServer.ToString("yyyy-MM-dd")
     End Function
 
@@ -349,8 +349,7 @@ Module VarGlobales
         Dim LaFechaInicial As Date
         Dim CorFech As NpgsqlCommand
         Dim DrFech As NpgsqlDataReader
-        Dim Contador2 As Integer
-        Dim Contador3 As Integer
+        Dim Contador As Integer
 
         LaFechaInicial = FechaInicial
 
@@ -358,10 +357,9 @@ Module VarGlobales
         CorFech.Parameters.AddWithValue("@dia", If(FechaInicial, ""))
 
         DrFech = CorFech.ExecuteReader
-        Contador2 = 1
-        Contador3 = DiasAsumar
+        Contador = 1
 
-        While Contador2 <= Contador3
+        While Contador <= DiasAsumar
 
             'Necesitamos asumir 1 día
             LaFechaInicial = LaFechaInicial.AddDays(1)
@@ -379,7 +377,7 @@ Module VarGlobales
                 'Se encuentra en la tabla de no laborables, entonces
                 'vuelva a brincar días
             Else
-                Contador2 = Contador2 + 1
+                Contador = Contador + 1
             End If
         End While
 
@@ -398,7 +396,6 @@ Module VarGlobales
         Dim CorFech As NpgsqlCommand
         Dim DrFech As NpgsqlDataReader
         Dim Contador As Integer
-        Dim Contador2 As Integer
 
         LaFechaInicial = FechaInicial
 
@@ -406,9 +403,8 @@ Module VarGlobales
         CorFech.Parameters.AddWithValue("@dia", If(FechaInicial, ""))
         DrFech = CorFech.ExecuteReader
         Contador = 1
-        Contador2 = DiasDiferencia
 
-        While Contador <= Contador2
+        While Contador <= DiasDiferencia
 
             'Necesitamos asumir 1 día
             LaFechaInicial = LaFechaInicial.AddDays(1)
@@ -513,19 +509,19 @@ Module VarGlobales
 
         'Variables utilizadas para ubicar fecha del servidor
         Dim HoraServidor As Date
-        Dim Proxyhr As New NpgsqlCommand("SELECT to_char(CURRENT_TIMESTAMP,'HH24:MI:SS') AS hora", ConexionPg)
+        Dim CmdHora As New NpgsqlCommand("SELECT to_char(CURRENT_TIMESTAMP,'HH24:MI:SS') AS hora", ConexionPg)
 
         'Poblando valor de fecha de servidor
-        Dim Ffecha As NpgsqlDataReader
-        Ffecha = Proxyhr.ExecuteReader
+        Dim DrHora As NpgsqlDataReader
+        DrHora = CmdHora.ExecuteReader
 
-        If Ffecha.HasRows Then
-            Ffecha.Read()
-            HoraServidor = Ffecha("hora")
-            Ffecha.Close()
+        If DrHora.HasRows Then
+            DrHora.Read()
+            HoraServidor = DrHora("hora")
+            DrHora.Close()
             Return HoraServidor.ToString("HH:mm:ss")
         Else
-            Ffecha.Close()
+            DrHora.Close()
             Return TimeOfDay
         End If
 
